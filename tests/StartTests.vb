@@ -1,0 +1,48 @@
+Imports System.IO
+Imports Xunit
+
+''' <summary>Job 1 (the start, F1 and Shift+F1) and job 6 (Shift+F5 設定).</summary>
+Public Class StartTests
+
+    <Fact>
+    Public Sub Start_OpensRangeScreen_AndF1SavesStaffNumber()
+        subPrepare(C_標準データ)
+        Dim strTitle As String = "", strYM As String = "", strBase As String = "", strHeader As String = ""
+        Dim blnChk As Boolean, blnZero As Boolean = True
+        subRun(Sub(frm) If TypeOf frm Is Form Then frm.Controls.OfType(Of TextBox).First.Text = "123" : frm.AcceptButton.PerformClick(),
+               Sub(frm)
+                   strTitle = frm.Text
+                   strYM = frm.txt年月From.Text
+                   strBase = frm.txt日付From.Text
+                   blnChk = frm.chk1_1.Checked And frm.chk1_2.Checked
+                   blnZero = frm.chk2_1.Checked
+                   subKey(frm, 13)
+                   strHeader = frm.CntHP.mcntHP_NAME(8)
+               End Sub)
+
+        Assert.Equal("MT2125日別担当者別売上表", strTitle)
+        Assert.Equal("2026/11", strYM)
+        Assert.Equal("2026/11/01", strBase)
+        Assert.True(blnChk)
+        Assert.False(blnZero)
+        Assert.Equal("00123", strHeader)
+        Assert.Contains("<Xml担当者>00123</Xml担当者>", File.ReadAllText(gstr初期設定))
+        Assert.Contains("日 別 担 当 者 別 売 上 表", File.ReadAllText(gstr画面定義, Text.Encoding.GetEncoding("Shift_JIS")))
+
+        ' The next start reads the definition written by the first.
+        File.WriteAllText(gstr画面定義, File.ReadAllText(gstr画面定義, Text.Encoding.GetEncoding("Shift_JIS")).Replace("日 別 担 当 者 別 売 上 表", "担 当 者 日 報"), Text.Encoding.GetEncoding("Shift_JIS"))
+        subPrepare(C_標準データ, True)
+        subRun(Sub(frm) strTitle = frm.Text)
+        Assert.Equal("MT2125担当者日報", strTitle)
+    End Sub
+
+    <Fact>
+    Public Sub Start_UnreadableDefinition_ShowsMessage90AndCloses()
+        subPrepare(C_標準データ)
+        File.WriteAllText(gstr画面定義, "<XmlData><Xml名称>")
+        subPrepare(C_標準データ, True)
+        subRun()
+        Assert.Contains(glstMsgBox, Function(s) s.Contains("画面定義ファイルが読み込めません"))
+    End Sub
+
+End Class
