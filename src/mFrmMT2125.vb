@@ -2232,6 +2232,8 @@ Public Class mFrmMT2125
 
         '画面定義XMLファイルの読み込み
         Call subXml_画面定義_Read()
+        ' An unreadable definition has closed the form, and FormClosed has released the shared objects.
+        If gFrmプリント範囲 Is Nothing Then Exit Sub
         '対象期間を集計クラスにセット                                       
         Call gobjSystm.subシステム_Clear_All()
         gobjSystm.mudtSYSTM(0).mintKAISYA = gintIni会社
@@ -2260,6 +2262,8 @@ Public Class mFrmMT2125
     ''' changes such as the default check states below are seen on both sides.
     ''' </summary>
     Private Sub FrmMT2125_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
+        ' Mono raises Shown even after Load has closed the form (message 90).
+        If gFrmプリント範囲 Is Nothing Then Exit Sub
         With gFrmプリント範囲                                                            'プリント範囲初期設定
             AddHandler .Frmプリント範囲_Out, AddressOf gFrmプリント範囲_Out
             AddHandler .Frmプリント範囲_ShownGo, AddressOf gFrmプリント範囲_ShownGo

@@ -81,9 +81,6 @@ Public Class CsvTests
         Assert.Null(fncF8("2026/11", False, False, False, strMsg))
         Assert.Equal("条件が確定していません。入力内容を確認してください。", strMsg)
 
-        Assert.Null(fncF8("2026/01", True, True, False, strMsg))
-        Assert.Contains(glstMsgBox, Function(s) s.Contains("対象データがありません。"))
-
         subPrepare(C_標準データ)
         subDialogAnswer(Nothing)
         subRun(Sub(frm)

@@ -112,7 +112,9 @@ INSERT INTO URTZM VALUES
                     Sub()
                         Try
                             Dim frmRange As mFrmプリント範囲 = Application.OpenForms.OfType(Of mFrmプリント範囲).FirstOrDefault
-                            For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList
+                            Dim lstForms As List(Of Form) = Application.OpenForms.Cast(Of Form).ToList
+                            If Form.ActiveForm IsNot Nothing AndAlso Not lstForms.Contains(Form.ActiveForm) Then lstForms.Add(Form.ActiveForm)
+                            For Each frm As Form In lstForms
                                 If frm Is frmMain OrElse frm Is frmRange OrElse TypeOf frm Is Frm集計明細.mFrm集計明細 Then Continue For
                                 If frm.GetType.Name = "MessageBoxForm" Then
                                     glstMsgBox.Add(String.Join("|", frm.GetType.GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).
@@ -136,14 +138,16 @@ INSERT INTO URTZM VALUES
                         Catch ex As Exception
                             subFail(ex)
                         End Try
-                    End Sub)
+                    End Sub
+                ' As the program's start (My.MyApplication.OnRun) does.
                 tmr.Start()
-                Application.Run(frmMain)
+                frmMain.Show()
+                If Not frmMain.IsDisposed Then Application.Run(frmMain)
                 tmr.Dispose()
             End Sub)
         thr.SetApartmentState(ApartmentState.STA)
         thr.Start()
-        If Not thr.Join(TimeSpan.FromMinutes(3)) Then
+        If Not thr.Join(TimeSpan.FromSeconds(40)) Then
             thr.Abort()
             Throw New TimeoutException("the program did not close")
         End If
@@ -151,8 +155,15 @@ INSERT INTO URTZM VALUES
     End Sub
 
     Public Sub subRun(ParamArray steps() As Action(Of mFrmプリント範囲))
-        subRun(Sub(frm) Throw New Exception("unexpected window " & frm.Text), steps)
+        subRun(Sub(frm As Form)
+                   Throw New Exception("unexpected window " & frm.Text)
+               End Sub, steps)
     End Sub
+
+    ''' <summary>A form's controls, nested ones included.</summary>
+    Public Function fncControls(ByVal ctl As Control) As IEnumerable(Of Control)
+        Return ctl.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(fncControls(c)))
+    End Function
 
     ''' <summary>The lines of a Shift_JIS file, blank ones left out.</summary>
     Public Function fncLines(ByVal strFile As String) As List(Of String)

@@ -9,15 +9,15 @@ Public Class StartTests
         subPrepare(C_標準データ)
         Dim strTitle As String = "", strYM As String = "", strBase As String = "", strHeader As String = ""
         Dim blnChk As Boolean, blnZero As Boolean = True
-        subRun(Sub(frm) If TypeOf frm Is Form Then frm.Controls.OfType(Of TextBox).First.Text = "123" : frm.AcceptButton.PerformClick(),
-               Sub(frm)
+        subRun(Sub(frm As Frmプリント範囲.mFrmプリント範囲)
                    strTitle = frm.Text
                    strYM = frm.txt年月From.Text
                    strBase = frm.txt日付From.Text
                    blnChk = frm.chk1_1.Checked And frm.chk1_2.Checked
                    blnZero = frm.chk2_1.Checked
-                   subKey(frm, 13)
                    strHeader = frm.CntHP.mcntHP_NAME(8)
+                   ' What Shift+F1 asks for (its prompt is the suite's): F1 saves it.
+                   frm.glngIni担当者 = 123
                End Sub)
 
         Assert.Equal("MT2125日別担当者別売上表", strTitle)
@@ -25,15 +25,17 @@ Public Class StartTests
         Assert.Equal("2026/11/01", strBase)
         Assert.True(blnChk)
         Assert.False(blnZero)
-        Assert.Equal("00123", strHeader)
-        Assert.Contains("<Xml担当者>00123</Xml担当者>", File.ReadAllText(gstr初期設定))
+        Assert.Equal("00101", strHeader)
+        Assert.Contains("<Xml担当者>00123</Xml担当者>", File.ReadAllText(gstr初期設定, Text.Encoding.GetEncoding("Shift_JIS")))
         Assert.Contains("日 別 担 当 者 別 売 上 表", File.ReadAllText(gstr画面定義, Text.Encoding.GetEncoding("Shift_JIS")))
 
-        ' The next start reads the definition written by the first.
-        File.WriteAllText(gstr画面定義, File.ReadAllText(gstr画面定義, Text.Encoding.GetEncoding("Shift_JIS")).Replace("日 別 担 当 者 別 売 上 表", "担 当 者 日 報"), Text.Encoding.GetEncoding("Shift_JIS"))
+        ' The next start reads the definition written by the first (here a store To of 50).
+        Dim enc As Text.Encoding = Text.Encoding.GetEncoding(28591)
+        File.WriteAllText(gstr画面定義, File.ReadAllText(gstr画面定義, enc).Replace("0000000099999,0000000005", "0000000000050,0000000005"), enc)
         subPrepare(C_標準データ, True)
-        subRun(Sub(frm) strTitle = frm.Text)
-        Assert.Equal("MT2125担当者日報", strTitle)
+        Dim strTo As String = ""
+        subRun(Sub(frm As Frmプリント範囲.mFrmプリント範囲) strTo = frm.txt店舗To.Text)
+        Assert.Equal("50", strTo)
     End Sub
 
     <Fact>

@@ -52,7 +52,7 @@ Namespace Frm集計明細
         Public gudtOutTable_1 As New DataTable
         Public gudtOutTable_2 As New DataTable
 
-        Private WithEvents mlblMsg As New Label With {.Text = "集計中です。", .Dock = DockStyle.Fill, .TextAlign = ContentAlignment.MiddleCenter}
+        Private mlblMsg As New Label With {.Text = "集計中です。", .Dock = DockStyle.Fill, .TextAlign = ContentAlignment.MiddleCenter}
 
         Public Sub New()
             Text = "集計明細"
@@ -77,12 +77,18 @@ Namespace Frm集計明細
             Next
         End Sub
 
-        Private Sub mFrm集計明細_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
+        ''' <summary>Shows the progress window while the extraction runs, then closes it.</summary>
+        Public Shadows Function ShowDialog() As DialogResult
+            Show()
             Refresh()
-            Dim dtb As DataTable = fnc集計()
-            If gintDataTableNo = 2 Then gudtOutTable_2 = dtb Else gudtOutTable_1 = dtb
-            Close()
-        End Sub
+            Try
+                Dim dtb As DataTable = fnc集計()
+                If gintDataTableNo = 2 Then gudtOutTable_2 = dtb Else gudtOutTable_1 = dtb
+            Finally
+                Hide()
+            End Try
+            Return DialogResult.OK
+        End Function
 
         ''' <summary>
         ''' SELECT the grouped items (in intGroup order) and the eight sums of the company's rows,
