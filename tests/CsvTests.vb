@@ -88,6 +88,9 @@ Public Class CsvTests
                    strMsg = frm.CntFP.mcntFPstrMsg
                End Sub)
         Assert.Equal("キャンセルされました。", strMsg)
+
+        Assert.Null(fncF8("2026/10", True, True, False, strMsg))
+        Assert.Contains(glstMsgBox, Function(s) s.Contains("対象データがありません。"))
     End Sub
 
 End Class

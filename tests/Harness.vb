@@ -101,6 +101,9 @@ INSERT INTO URTZM VALUES
                 Dim blnBusy As Boolean = False
                 Dim frmMain As New MT2125.mFrmMT2125
                 Dim tmr As New Windows.Forms.Timer With {.Interval = 150}
+                ' Mono does not fire a timer again while its own Tick runs, so the windows a step's
+                ' modal loop opens are handled by a second timer.
+                Dim tmrModal As New Windows.Forms.Timer With {.Interval = 100}
                 Dim subFail = Sub(ex As Exception)
                                   If excFail Is Nothing Then excFail = ex
                                   For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList
@@ -108,23 +111,30 @@ INSERT INTO URTZM VALUES
                                   Next
                               End Sub
                 AddHandler Application.ThreadException, Sub(s, e) subFail(e.Exception)
-                AddHandler tmr.Tick,
+                AddHandler tmrModal.Tick,
                     Sub()
                         Try
-                            Dim frmRange As mFrmプリント範囲 = Application.OpenForms.OfType(Of mFrmプリント範囲).FirstOrDefault
-                            Dim lstForms As List(Of Form) = Application.OpenForms.Cast(Of Form).ToList
-                            If Form.ActiveForm IsNot Nothing AndAlso Not lstForms.Contains(Form.ActiveForm) Then lstForms.Add(Form.ActiveForm)
-                            For Each frm As Form In lstForms
-                                If frm Is frmMain OrElse frm Is frmRange OrElse TypeOf frm Is Frm集計明細.mFrm集計明細 Then Continue For
+                            For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList
+                                If frm Is frmMain OrElse TypeOf frm Is mFrmプリント範囲 OrElse TypeOf frm Is Frm集計明細.mFrm集計明細 Then Continue For
                                 If frm.GetType.Name = "MessageBoxForm" Then
                                     glstMsgBox.Add(String.Join("|", frm.GetType.GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).
                                         Where(Function(f) f.FieldType Is GetType(String)).Select(Function(f) CStr(f.GetValue(frm)))))
                                     frm.Close()
                                 ElseIf frm.Visible Then
+                                    tmrModal.Stop()
                                     fncModal(frm)
                                     frm.Close()
+                                    tmrModal.Start()
                                 End If
                             Next
+                        Catch ex As Exception
+                            subFail(ex)
+                        End Try
+                    End Sub
+                AddHandler tmr.Tick,
+                    Sub()
+                        Try
+                            Dim frmRange As mFrmプリント範囲 = Application.OpenForms.OfType(Of mFrmプリント範囲).FirstOrDefault
                             If blnBusy OrElse frmRange Is Nothing OrElse Not frmRange.Visible Then Exit Sub
                             blnBusy = True
                             If intStep < steps.Length Then
@@ -141,9 +151,11 @@ INSERT INTO URTZM VALUES
                     End Sub
                 ' As the program's start (My.MyApplication.OnRun) does.
                 tmr.Start()
+                tmrModal.Start()
                 frmMain.Show()
                 If Not frmMain.IsDisposed Then Application.Run(frmMain)
                 tmr.Dispose()
+                tmrModal.Dispose()
             End Sub)
         thr.SetApartmentState(ApartmentState.STA)
         thr.Start()

@@ -9,15 +9,19 @@ Public Class StartTests
         subPrepare(C_標準データ)
         Dim strTitle As String = "", strYM As String = "", strBase As String = "", strHeader As String = ""
         Dim blnChk As Boolean, blnZero As Boolean = True
-        subRun(Sub(frm As Frmプリント範囲.mFrmプリント範囲)
+        ' Shift+F1 asks for the staff number: the prompt gets 123.
+        subRun(Sub(frm As Form)
+                   fncControls(frm).OfType(Of TextBox).First.Text = "123"
+                   frm.AcceptButton.PerformClick()
+               End Sub,
+               Sub(frm As Frmプリント範囲.mFrmプリント範囲)
                    strTitle = frm.Text
                    strYM = frm.txt年月From.Text
                    strBase = frm.txt日付From.Text
                    blnChk = frm.chk1_1.Checked And frm.chk1_2.Checked
                    blnZero = frm.chk2_1.Checked
                    strHeader = frm.CntHP.mcntHP_NAME(8)
-                   ' What Shift+F1 asks for (its prompt is the suite's): F1 saves it.
-                   frm.glngIni担当者 = 123
+                   subKey(frm, 13)
                End Sub)
 
         Assert.Equal("MT2125日別担当者別売上表", strTitle)
@@ -45,6 +49,42 @@ Public Class StartTests
         subPrepare(C_標準データ, True)
         subRun()
         Assert.Contains(glstMsgBox, Function(s) s.Contains("画面定義ファイルが読み込めません"))
+    End Sub
+
+    <Fact>
+    Public Sub ShiftF5_SavesThePrinterOfF6_CancelKeepsIt()
+        Dim strSpool As String = Path.Combine(gstrDir, "SPOOL", "PRN1.prn")
+        File.Delete(strSpool)
+        Dim strHeader As String = "", strAfterCancel As String = ""
+        subPrepare(C_標準データ)
+        subRun(Sub(frm As Form)
+                   frm.Controls.Find("cmbプリンター", True)(0).Text = "PRN1"
+                   CType(frm.Controls.Find("btnOK", True)(0), Button).PerformClick()
+               End Sub,
+               Sub(frm As Frmプリント範囲.mFrmプリント範囲)
+                   subKey(frm, 17)
+                   strHeader = frm.CntHP.mcntHP_NAME(11)
+               End Sub,
+               Sub(frm As Frmプリント範囲.mFrmプリント範囲) subKey(frm, 6))
+        Assert.Equal("PRN1", strHeader)
+        Assert.Contains("<Xmlプリンター>PRN1</Xmlプリンター>", File.ReadAllText(gstr画面定義, Text.Encoding.GetEncoding("Shift_JIS")))
+        Assert.Contains("70,000", File.ReadAllText(strSpool))
+
+        ' After a restart the header still shows it; Cancel changes neither header nor file.
+        Dim strFile As String = File.ReadAllText(gstr画面定義)
+        subPrepare(C_標準データ, True)
+        subRun(Sub(frm As Form)
+                   frm.Controls.Find("cmbプリンター", True)(0).Text = "PRN2"
+                   CType(frm.Controls.Find("btnCancel", True)(0), Button).PerformClick()
+               End Sub,
+               Sub(frm As Frmプリント範囲.mFrmプリント範囲)
+                   strHeader = frm.CntHP.mcntHP_NAME(11)
+                   subKey(frm, 17)
+                   strAfterCancel = frm.CntHP.mcntHP_NAME(11)
+               End Sub)
+        Assert.Equal("PRN1", strHeader)
+        Assert.Equal("PRN1", strAfterCancel)
+        Assert.Equal(strFile, File.ReadAllText(gstr画面定義))
     End Sub
 
 End Class
