@@ -340,15 +340,10 @@ Namespace Frmプリント範囲
             If cnn Is Nothing OrElse cnn.State <> ConnectionState.Open Then cnn = gobjCommDB.mcnnMate
             If cnn Is Nothing OrElse cnn.State <> ConnectionState.Open Then Exit Sub
             Dim intKaisya As Integer = CInt(Val(gobjCommDB.Xml初期設定.Xml会社))
+            Dim objTenpo As New clsTENPO.mclsTENPO With {.mcnnMate = cnn, .mobjcommDB = gobjCommDB, .mintKAISYA = intKaisya}
+            objTenpo.FncTENPO_DataTable_Get(gdtbTenpo, False)
             Try
-                Dim cmd As New OracleCommand("SELECT TENPO, NM FROM TENPO WHERE KAISYA = :KAISYA ORDER BY TENPO", cnn)
-                cmd.Parameters.AddWithValue(":KAISYA", intKaisya)
-                Using rdr As OracleDataReader = cmd.ExecuteReader()
-                    While rdr.Read()
-                        gdtbTenpo.Rows.Add(CInt(rdr("TENPO")), rdr("NM"))
-                    End While
-                End Using
-                cmd = New OracleCommand("SELECT TANTO, NM FROM TANTO WHERE KAISYA = :KAISYA ORDER BY TANTO", cnn)
+                Dim cmd As New OracleCommand("SELECT TANTO, NM FROM TANTO WHERE KAISYA = :KAISYA ORDER BY TANTO", cnn)
                 cmd.Parameters.AddWithValue(":KAISYA", intKaisya)
                 Using rdr As OracleDataReader = cmd.ExecuteReader()
                     While rdr.Read()
