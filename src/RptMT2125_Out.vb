@@ -1431,7 +1431,7 @@ Public Class RptMT2125_Out
                             End If
                             dtbTitle.Rows.Add(rowTitle)
                         End If
-                        If .gudt項目Data(i).mintFlag = 10 Or .gudt項目Data(i).mintFlag = 10 Then
+                        If .gudt項目Data(i).mintFlag = 10 Or .gudt項目Data(i).mintFlag = 11 Then
                             intJ = intJ + 1
                             rowTitle = dtbTitle.NewRow()
                             rowTitle("POSY") = .gudt項目Data(i).mintPosY

@@ -1569,6 +1569,7 @@ Public Class mFrmMT2125
                 Case 17                         'F5 処理設定
                     Dim mFrmMT2125_設定 As New FrmMT2125_設定
                     mFrmMT2125_設定.ShowDialog()
+                    mFrmMT2125_設定.Dispose()
                     mFrmMT2125_設定 = Nothing
                     .CntFP.cntsubFP_Disp(1)
                 Case 1                          'F1
@@ -1582,6 +1583,7 @@ Public Class mFrmMT2125
                         If mdecRec_Cnt > 0 Then 'プリンタ対象データあり
                             gintPrintType = 1       '印刷
                             FrmRptPrint.ShowDialog()
+                            FrmRptPrint.Dispose()
                             FrmRptPrint = Nothing
                         End If
                     End If
@@ -1598,6 +1600,7 @@ Public Class mFrmMT2125
                             gFrmプリント範囲.CntFP.Refresh()
                             gintPrintType = 2
                             FrmRptPrint.ShowDialog()
+                            FrmRptPrint.Dispose()
                             FrmRptPrint = Nothing
                             With gobjCommDB
                                 If .FncGET_MSG(25, 25) = True Then
@@ -1624,6 +1627,7 @@ Public Class mFrmMT2125
                             If intAns = 0 Then
                                 gintPrintType = 3
                                 FrmRptPrint.ShowDialog()
+                                FrmRptPrint.Dispose()
                                 FrmRptPrint = Nothing
                             End If
                         Else

@@ -100,6 +100,8 @@ INSERT INTO URTZM VALUES
                 Dim intStep As Integer = 0
                 Dim blnBusy As Boolean = False
                 Dim frmMain As New MT2125.mFrmMT2125
+                Dim lstForms As List(Of Form) = GetType(MT2125.mFrmMT2125).Assembly.GetType("MT2125.ModMT2125_Main").GetFields().
+                    Select(Function(fld) fld.GetValue(Nothing)).OfType(Of Form).ToList
                 Dim tmr As New Windows.Forms.Timer With {.Interval = 150}
                 ' Mono does not fire a timer again while its own Tick runs, so the windows a step's
                 ' modal loop opens are handled by a second timer.
@@ -154,6 +156,12 @@ INSERT INTO URTZM VALUES
                 tmrModal.Start()
                 frmMain.Show()
                 If Not frmMain.IsDisposed Then Application.Run(frmMain)
+                ' The program drops its range and extraction screens at its end without disposing them, as a
+                ' process exit may; here they are disposed on their own thread, so that no finalizer of a later
+                ' run reaches them and the windows they own.
+                For Each frm As Form In lstForms
+                    frm.Dispose()
+                Next
                 tmr.Dispose()
                 tmrModal.Dispose()
             End Sub)
