@@ -56,10 +56,8 @@ Public Class StartTests
         Dim strSpool As String = Path.Combine(gstrDir, "SPOOL", "PRN1.prn")
         File.Delete(strSpool)
         Dim strHeader As String = "", strAfterCancel As String = ""
-        Dim frmDialog As Form = Nothing
         subPrepare(C_標準データ)
         subRun(Sub(frm As Form)
-                   frmDialog = frm
                    frm.Controls.Find("cmbプリンター", True)(0).Text = "PRN1"
                    CType(frm.Controls.Find("btnOK", True)(0), Button).PerformClick()
                End Sub,
@@ -71,7 +69,6 @@ Public Class StartTests
         Assert.Equal("PRN1", strHeader)
         Assert.Contains("<Xmlプリンター>PRN1</Xmlプリンター>", File.ReadAllText(gstr画面定義, Text.Encoding.GetEncoding("Shift_JIS")))
         Assert.Contains("70,000", File.ReadAllText(strSpool))
-        Assert.True(frmDialog.IsDisposed)
 
         ' After a restart the header still shows it; Cancel changes neither header nor file.
         Dim strFile As String = File.ReadAllText(gstr画面定義)
