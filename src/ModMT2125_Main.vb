@@ -1,8 +1,8 @@
 Imports System.Data
 
-Imports ActiveReports
-Imports ActiveReports.Export.Pdf
-Imports ActiveReports.Document
+Imports DataDynamics.ActiveReports
+Imports DataDynamics.ActiveReports.Export.Pdf
+Imports DataDynamics.ActiveReports.Document
 
 Module ModMT2125_Main
 
