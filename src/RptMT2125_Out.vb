@@ -522,14 +522,14 @@ Public Class RptMT2125_Out
             lngTANTO = mRow_Main.Item("TANTO")
 
             '店舗品種計.チェック有りの明細
-            If Not gblnItemTenpo And (intTENPO <> 99999 _
+            If Not gblnItemTenpo And (intTENPO <> C_全店合計キー _
                                 Or lngTANTO <> 0) Then
                 ' When gblnItemTenpo is off, every row other than the store-total row (TENPO
                 ' 99999, TANTO 0) is skipped.
                 mintI = mintI + 1
                 gcntFP.mcntFPintPbar(1) = mintI
                 gcntFP.cntsubFP_Disp(6)
-            ElseIf gblnZeroOff And (intTENPO <> 99999 _
+            ElseIf gblnZeroOff And (intTENPO <> C_全店合計キー _
                                 Or lngTANTO <> 0) _
                                 And Not CBool(mRow_Main.Item("TUKI_ARI")) Then
                 ' With gblnZeroOff on, store/staff rows whose TUKI_ARI is false are skipped. The
@@ -537,7 +537,7 @@ Public Class RptMT2125_Out
                 mintI = mintI + 1
                 gcntFP.mcntFPintPbar(1) = mintI
                 gcntFP.cntsubFP_Disp(6)
-            ElseIf Not gblnAllTenpo And intTENPO = 99999 _
+            ElseIf Not gblnAllTenpo And intTENPO = C_全店合計キー _
                                 And lngTANTO = 0 Then
                 ' The store-total row prints only when gblnAllTenpo is set. The branches are
                 ' tested in order, so a row caught by an earlier rule never reaches this one.
@@ -566,14 +566,14 @@ Public Class RptMT2125_Out
             mlngTANTO = lngTANTO
             ' Store 99999 is the store-total row. It prints with a blank store code and the fixed
             ' name 店舗合計, and GrpFTENPO reads the blank code back as 99999.
-            If intTENPO <> 99999 Then
+            If intTENPO <> C_全店合計キー Then
                 Fields("TENPO_CD").Value = Format(intTENPO, "####0")
                 Fields("TENPO_NM").Value = gFnc店舗名称取得(intTENPO)
             Else
                 Fields("TENPO_CD").Value = ""
                 Fields("TENPO_NM").Value = "店舗合計"
             End If
-            If intTENPO = 99999 Then
+            If intTENPO = C_全店合計キー Then
                 Fields("TANTO_CD").Value = ""
                 Fields("TANTO_NM").Value = ""
             Else
@@ -773,7 +773,7 @@ Public Class RptMT2125_Out
         ' It is looked up here as store 99999, staff 0.
         If Trim(txtTENPO_CD.Text) = "" _
             Then
-            intTENPO = 99999
+            intTENPO = C_全店合計キー
             lngTANTO = 0
         Else
             ' Implicit conversion under Option Strict Off. It only works because FetchData writes
@@ -834,7 +834,7 @@ Public Class RptMT2125_Out
             txtSUM_ARARI_YOSANHI.Visible = True
         End If
         '------------------------------------------------------------------------------------------------------
-        If intTENPO <> 99999 Then
+        If intTENPO <> C_全店合計キー Then
             ' For a store group, the staff member's month row is found by staff code alone, so it
             ' spans every store. This is what makes the subtraction below give the figures from
             ' the other stores.
@@ -932,7 +932,7 @@ Public Class RptMT2125_Out
             txtTATEN_ARARI_YOSANHI.Visible = True
         End If
         '----------------------------------------------------------------------------------------------------
-        If intTENPO <> 99999 Then
+        If intTENPO <> C_全店合計キー Then
             ' Same lookup as the other-store block, now printed whole as the monthly total.
             ReDim objKEY(0)
             objKEY(0) = lngTANTO
@@ -1036,7 +1036,7 @@ Public Class RptMT2125_Out
         ' decZENNEN was set just above to this period's gross sales, before decURIAGE is reloaded
         ' with last year's figure. Moving that assignment below the reload would make the
         ' year-on-year ratio 100 for every group.
-        If intTENPO <> 99999 Then
+        If intTENPO <> C_全店合計キー Then
             ReDim objKEY(0)
             objKEY(0) = lngTANTO
             ' The previous-year row for the staff member is keyed the same way as the monthly
@@ -1135,7 +1135,7 @@ Public Class RptMT2125_Out
         End If
 
         '----------------------------------------------------------------------------------------------------
-        If intTENPO <> 99999 Then
+        If intTENPO <> C_全店合計キー Then
             ReDim objKEY(0)
             objKEY(0) = lngTANTO
             ' The cumulative row for the staff member is shown as is, with the same ratio rules as

@@ -548,17 +548,17 @@ Public Class mFrmMT2125
             Dim lngTANTO As Long = rowEIGYO("TANTO")
             ' With chk1_1 unchecked, only the 99999 store-total key, always registered with staff
             ' 0, reaches the else branch. All other rows are skipped.
-            If gblnItemTenpo = False And (intTENPO <> 99999 Or lngTANTO <> 0) Then
+            If gblnItemTenpo = False And (intTENPO <> C_全店合計キー Or lngTANTO <> 0) Then
             Else
                 ' The zero-sales option drops only individual store rows; it never removes the
                 ' store-total row.
-                If gblnZeroOff = True And (intTENPO <> 99999 Or lngTANTO <> 0) And CBool(rowEIGYO("TUKI_ARI")) = False Then
+                If gblnZeroOff = True And (intTENPO <> C_全店合計キー Or lngTANTO <> 0) And CBool(rowEIGYO("TUKI_ARI")) = False Then
                     Continue For
                 End If
-                If gblnAllTenpo = False And intTENPO = 99999 And lngTANTO = 0 Then
+                If gblnAllTenpo = False And intTENPO = C_全店合計キー And lngTANTO = 0 Then
                     Continue For
                 End If
-                If intTENPO = 99999 Then
+                If intTENPO = C_全店合計キー Then
                     strTENPO_To = ""
                     strTENPO_Nm = "店舗合計"
                 Else
@@ -567,7 +567,7 @@ Public Class mFrmMT2125
                 End If
                 ' Staff columns are blanked for the store total. The test is on the store because
                 ' the total key only ever has staff 0.
-                If intTENPO = 99999 Then
+                If intTENPO = C_全店合計キー Then
                     strTanto_To = ""
                     strTanto_Nm = ""
                 Else
@@ -808,14 +808,14 @@ Public Class mFrmMT2125
         dec条件 = 0
 
         strBuffer = ""
-        If intTENPO = 99999 Then
+        If intTENPO = C_全店合計キー Then
             strTENPO_To = ""
             strTENPO_Nm = "店舗合計"
         Else
             strTENPO_To = Format(intTENPO, "####0")
             strTENPO_Nm = gFnc店舗名称取得(intTENPO)
         End If
-        If intTENPO = 99999 Then
+        If intTENPO = C_全店合計キー Then
             strTANTO_To = ""
             strTANTO_Nm = ""
         Else
@@ -834,7 +834,7 @@ Public Class mFrmMT2125
         strBuffer = strBuffer & vbNewLine
 
         '他店分
-        If intTENPO <> 99999 Then
+        If intTENPO <> C_全店合計キー Then
             rowData = gdtb集計_担当_月間.Rows.Find(New Object() {lngTANTO})
             If rowData Is Nothing Then
                 rowData = gdtb集計_担当_月間.NewRow
@@ -867,7 +867,7 @@ Public Class mFrmMT2125
         strBuffer = strBuffer & "," & fncCSV_行編集(udtCSV_データ)
         strBuffer = strBuffer & vbNewLine
         '合計
-        If intTENPO <> 99999 Then
+        If intTENPO <> C_全店合計キー Then
             rowData = gdtb集計_担当_月間.Rows.Find(New Object() {lngTANTO})
             If rowData Is Nothing Then
                 rowData = gdtb集計_担当_月間.NewRow
@@ -933,7 +933,7 @@ Public Class mFrmMT2125
         ' decZenUri, set just above, holds this month's 合計 sales. From here on udtCSV_データ is
         ' reloaded with prior-year values, so that assignment must stay before this point or the
         ' ratio would compare the prior year with itself.
-        If intTENPO <> 99999 Then
+        If intTENPO <> C_全店合計キー Then
             rowData = gdtb集計_担当_前年.Rows.Find(New Object() {lngTANTO})
             If rowData Is Nothing Then
                 rowData = gdtb集計_担当_前年.NewRow
@@ -983,7 +983,7 @@ Public Class mFrmMT2125
         strBuffer = strBuffer & vbNewLine
 
         '累計　
-        If intTENPO <> 99999 Then
+        If intTENPO <> C_全店合計キー Then
             rowData = gdtb集計_担当_累計.Rows.Find(New Object() {lngTANTO})
             If rowData Is Nothing Then
                 rowData = gdtb集計_担当_累計.NewRow
@@ -1161,7 +1161,7 @@ Public Class mFrmMT2125
         dtm日付 = dtmSTART
         Do                              '日付 LOOP
             rowDataWork = gdtb集計_日付.NewRow
-            rowDataWork("TENPO") = 99999
+            rowDataWork("TENPO") = C_全店合計キー
             rowDataWork("DATE") = dtm日付
             rowDataWork("YOUBI") = Format(dtm日付, "ddd")
             gdtb集計_日付.Rows.Add(rowDataWork)
@@ -1410,14 +1410,14 @@ Public Class mFrmMT2125
                     If gblnAllTenpo = True Then
                         '店舗合計
                         ReDim Pkey(2)
-                        Pkey(0) = 99999
+                        Pkey(0) = C_全店合計キー
                         Pkey(1) = 0
                         Pkey(2) = CDate(Format(CInt(.gudtOutTable_1.Rows(intI)("GDATE")), "0000/00/00"))
                         rowDataWork = gdtb集計_月間.Rows.Find(Pkey)
                         If rowDataWork Is Nothing Then
                             '新規作成
                             rowData = gdtb集計_月間.NewRow
-                            rowData("TENPO") = 99999
+                            rowData("TENPO") = C_全店合計キー
                             rowData("TANTO") = 0
                             rowData("DATE") = CDate(Format(CInt(.gudtOutTable_1.Rows(intI)("GDATE")), "0000/00/00"))
                             Call subデータ項目セット(rowData, intI)
@@ -1425,7 +1425,7 @@ Public Class mFrmMT2125
                         Else
                             Call subデータ項目セット(rowDataWork, intI)
                         End If
-                        Call sub作表キーセット(99999, 0) '作表キーセット
+                        Call sub作表キーセット(C_全店合計キー, 0) '作表キーセット
                     End If
                     '当期店舗に売上有なら作表キーセット
                     rowData = .gudtOutTable_1.Rows(intI)
@@ -1490,14 +1490,14 @@ Public Class mFrmMT2125
                     If gblnAllTenpo = True Then
                         '店舗合計
                         ReDim Pkey(2)
-                        Pkey(0) = 99999
+                        Pkey(0) = C_全店合計キー
                         Pkey(1) = 0
                         Pkey(2) = CDate(Format(CInt(.gudtOutTable_2.Rows(intI)("GDATE")), "0000/00/00"))
                         rowDataWork = gdtb集計_月間.Rows.Find(Pkey)
                         If rowDataWork Is Nothing Then
                             '新規作成
                             rowData = gdtb集計_月間.NewRow
-                            rowData("TENPO") = 99999
+                            rowData("TENPO") = C_全店合計キー
                             rowData("TANTO") = 0
                             rowData("DATE") = CDate(Format(CInt(.gudtOutTable_2.Rows(intI)("GDATE")), "0000/00/00"))
                             rowData("KAIIN") = CDec(.gudtOutTable_2.Rows(intI)("KYAKU_KSUU"))
@@ -1566,18 +1566,18 @@ Public Class mFrmMT2125
             .CntFP.mcntFPstrMsg = ""
             .CntFP.cntsubFP_Disp(5)
             Select Case e
-                Case 17                         'F5 処理設定
+                Case C_F設定                    'Shift+F5 処理設定
                     Dim mFrmMT2125_設定 As New FrmMT2125_設定
                     mFrmMT2125_設定.ShowDialog()
                     mFrmMT2125_設定.Dispose()
                     mFrmMT2125_設定 = Nothing
                     .CntFP.cntsubFP_Disp(1)
-                Case 1                          'F1
+                Case C_F終了                    'F1
                     ' The staff number is copied back before closing so that FormClosed saves it.
                     glngIni担当者 = .glngIni担当者
                     .Close()
                     Me.Close()
-                Case 5                          'F5
+                Case C_F印刷                    'F5
                     If fnc実行条件チェック() = True Then
                         Call subプリント実行処理()                               'プリント処理
                         If mdecRec_Cnt > 0 Then 'プリンタ対象データあり
@@ -1587,7 +1587,7 @@ Public Class mFrmMT2125
                             FrmRptPrint = Nothing
                         End If
                     End If
-                Case 6                          'F6
+                Case C_F即印刷                  'F6
                     If fnc実行条件チェック() = True Then
                         Call subプリント実行処理()                               'プリント処理
                         If mdecRec_Cnt > 0 Then 'プリンタ対象データあり
@@ -1611,7 +1611,7 @@ Public Class mFrmMT2125
                             gFrmプリント範囲.CntFP.Refresh()
                         End If
                     End If
-                Case 7                          'F7
+                Case C_FＰＤＦ                    'F7
                     If fnc実行条件チェック() = True Then
                         Call subプリント実行処理()                               'プリント処理
                         If mdecRec_Cnt > 0 Then 'プリンタ対象データあり
@@ -1637,7 +1637,7 @@ Public Class mFrmMT2125
                             .CntFP.cntsubFP_Disp(5)
                         End If
                     End If
-                Case 8                          'F8
+                Case C_FＣＳＶ                    'F8
                     If fnc実行条件チェック() = True Then
                         Call subプリント実行処理()                               'プリント処理
                         If mdecRec_Cnt > 0 Then 'プリンタ対象データあり
