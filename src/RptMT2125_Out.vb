@@ -1260,7 +1260,7 @@ Public Class RptMT2125_Out
         ' lbl13 is shared with the third radio group below. When that group's flag is 1, its text
         ' replaces the text set here.
         If gblnZeroOff Then
-            Dim intIndex As Integer = 2
+            Dim intIndex As Integer = C_チェック2
             With Me
                 lbl13.Text = gudtチェックボックス項目Data(intIndex).mstrGbxNm & Space(2) & gudtチェックボックス項目Data(intIndex).mstrchkNm1
                 lbl13.Visible = True
@@ -1269,7 +1269,7 @@ Public Class RptMT2125_Out
             Me.lbl13.Visible = False
         End If
         'ラジオボックス（数量／金額）
-        Dim intIdx As Integer = 2
+        Dim intIdx As Integer = C_ラジオ2
         ' The label text is the group name, two spaces and the chosen option's name. A type
         ' outside 1 to 8 leaves the label visible with its previous text.
         If gudtラジオボックス項目Data(intIdx).mintFlag = 1 Then
@@ -1297,7 +1297,7 @@ Public Class RptMT2125_Out
         End If
 
         'ラジオボックス（分析期間）
-        intIdx = 1
+        intIdx = C_ラジオ1
         If gudtラジオボックス項目Data(intIdx).mintFlag = 1 Then
 
             With Me
@@ -1322,7 +1322,7 @@ Public Class RptMT2125_Out
             End With
         End If
         'ラジオボックス
-        intIdx = 3
+        intIdx = C_ラジオ3
         ' This runs after the gblnZeroOff check, so it decides the final text of lbl13.
         If gudtラジオボックス項目Data(intIdx).mintFlag = 1 Then
 
@@ -1350,7 +1350,7 @@ Public Class RptMT2125_Out
 
         '-----------------------------------------
 
-        Dim j As Int32 = 1
+        Dim j As Int32 = C_ヘッダー1
         ' Column captions come from header entry 1, and only the first two get a trailing colon.
         lblH1.Text = gudt帳票ヘッダー項目Data(j).mstrHeaderNm1 & ":"
         lblH2.Text = gudt帳票ヘッダー項目Data(j).mstrHeaderNm2 & ":"
@@ -1414,7 +1414,7 @@ Public Class RptMT2125_Out
         For i = 1 To 23
             With gFrmプリント範囲         ''検索条件を取得する為読込む
                 Select Case i
-                    Case 1                  ''テンポ
+                    Case C_店舗               ''テンポ
                         ' The store line also prints whenever gintIni処理店舗 is not 99999. Only at
                         ' 99999 does it get a TO value, so a fixed store prints as a single value.
                         If .gudt項目Data(i).mintFlag = 1 Or gintIni処理店舗 <> 99999 Then
@@ -1441,7 +1441,7 @@ Public Class RptMT2125_Out
                             rowTitle("TOFLAG") = 0
                             dtbTitle.Rows.Add(rowTitle)
                         End If
-                    Case 2                  ''年月
+                    Case C_年月               ''年月
                         ' Year/month is printed whenever its label on the form is visible, not
                         ' according to mintFlag.
                         If gFrmプリント範囲.lbl年月.Visible Then
@@ -1454,7 +1454,7 @@ Public Class RptMT2125_Out
                             rowTitle("TOFLAG") = .gudt項目Data(i).mintToTxtFlag
                             dtbTitle.Rows.Add(rowTitle)
                         End If
-                    Case 3                  ''日付
+                    Case C_日付               ''日付
                         If .gudt項目Data(i).mintFlag = 1 Then
                             intJ = intJ + 1
                             rowTitle = dtbTitle.NewRow()
@@ -1469,7 +1469,7 @@ Public Class RptMT2125_Out
                             End If
                             dtbTitle.Rows.Add(rowTitle)
                         End If
-                    Case 4                  ''大分類
+                    Case C_大分               ''大分類
                         If .gudt項目Data(i).mintFlag = 1 Then
                             intJ = intJ + 1
                             rowTitle = dtbTitle.NewRow()
@@ -1480,7 +1480,7 @@ Public Class RptMT2125_Out
                             rowTitle("TOFLAG") = .gudt項目Data(i).mintToTxtFlag
                             dtbTitle.Rows.Add(rowTitle)
                         End If
-                    Case 5                  ''分類
+                    Case C_分類               ''分類
                         If .gudt項目Data(i).mintFlag = 1 Then
                             intJ = intJ + 1
                             rowTitle = dtbTitle.NewRow()
@@ -1491,7 +1491,7 @@ Public Class RptMT2125_Out
                             rowTitle("TOFLAG") = .gudt項目Data(i).mintToTxtFlag
                             dtbTitle.Rows.Add(rowTitle)
                         End If
-                    Case 6                  ''部門
+                    Case C_部門               ''部門
                         If .gudt項目Data(i).mintFlag = 1 Then
                             intJ = intJ + 1
                             rowTitle = dtbTitle.NewRow()
@@ -1513,7 +1513,7 @@ Public Class RptMT2125_Out
                             rowTitle("TOFLAG") = 0
                             dtbTitle.Rows.Add(rowTitle)
                         End If
-                    Case 7                  ''仕入先
+                    Case C_仕入先              ''仕入先
                         If .gudt項目Data(i).mintFlag = 1 Then
                             intJ = intJ + 1
                             rowTitle = dtbTitle.NewRow()
@@ -1534,7 +1534,7 @@ Public Class RptMT2125_Out
                             rowTitle("TOFLAG") = 0
                             dtbTitle.Rows.Add(rowTitle)
                         End If
-                    Case 8                  ''メーカー
+                    Case C_メーカー             ''メーカー
                         If .gudt項目Data(i).mintFlag = 1 Then
                             intJ = intJ + 1
                             rowTitle = dtbTitle.NewRow()
@@ -1555,7 +1555,7 @@ Public Class RptMT2125_Out
                             rowTitle("TOFLAG") = 0
                             dtbTitle.Rows.Add(rowTitle)
                         End If
-                    Case 9                  ''商品
+                    Case C_商品               ''商品
                         If .gudt項目Data(i).mintFlag = 1 Then
                             intJ = intJ + 1
                             rowTitle = dtbTitle.NewRow()
@@ -1566,7 +1566,7 @@ Public Class RptMT2125_Out
                             rowTitle("TOFLAG") = .gudt項目Data(i).mintToTxtFlag
                             dtbTitle.Rows.Add(rowTitle)
                         End If
-                    Case 10                  ''得意先
+                    Case C_得意先               ''得意先
                         If .gudt項目Data(i).mintFlag = 1 Then
                             intJ = intJ + 1
                             rowTitle = dtbTitle.NewRow()
@@ -1577,7 +1577,7 @@ Public Class RptMT2125_Out
                             rowTitle("TOFLAG") = .gudt項目Data(i).mintToTxtFlag
                             dtbTitle.Rows.Add(rowTitle)
                         End If
-                    Case 11                  ''担当者
+                    Case C_担当者               ''担当者
                         If .gudt項目Data(i).mintFlag = 1 Then
                             intJ = intJ + 1
                             rowTitle = dtbTitle.NewRow()
@@ -1588,7 +1588,7 @@ Public Class RptMT2125_Out
                             rowTitle("TOFLAG") = .gudt項目Data(i).mintToTxtFlag
                             dtbTitle.Rows.Add(rowTitle)
                         End If
-                    Case 12
+                    Case C_クラス
                         If .gudt項目Data(i).mintFlag = 1 Then
                             intJ = intJ + 1
                             rowTitle = dtbTitle.NewRow()
@@ -1599,7 +1599,7 @@ Public Class RptMT2125_Out
                             rowTitle("TOFLAG") = .gudt項目Data(i).mintToTxtFlag
                             dtbTitle.Rows.Add(rowTitle)
                         End If
-                    Case 13
+                    Case C_委託
                         If .gudt項目Data(i).mintFlag = 1 Then
                             intJ = intJ + 1
                             rowTitle = dtbTitle.NewRow()
@@ -1610,7 +1610,7 @@ Public Class RptMT2125_Out
                             rowTitle("TOFLAG") = .gudt項目Data(i).mintToTxtFlag
                             dtbTitle.Rows.Add(rowTitle)
                         End If
-                    Case 14
+                    Case C_レポート
                         If .gudt項目Data(i).mintFlag = 1 Then
                             intJ = intJ + 1
                             rowTitle = dtbTitle.NewRow()
@@ -1621,7 +1621,7 @@ Public Class RptMT2125_Out
                             rowTitle("TOFLAG") = .gudt項目Data(i).mintToTxtFlag
                             dtbTitle.Rows.Add(rowTitle)
                         End If
-                    Case 15
+                    Case C_レジ
                         If .gudt項目Data(i).mintFlag = 1 Then
                             intJ = intJ + 1
                             rowTitle = dtbTitle.NewRow()
@@ -1632,7 +1632,7 @@ Public Class RptMT2125_Out
                             rowTitle("TOFLAG") = .gudt項目Data(i).mintToTxtFlag
                             dtbTitle.Rows.Add(rowTitle)
                         End If
-                    Case 16
+                    Case C_品番
                         If .gudt項目Data(i).mintFlag = 1 Then
                             intJ = intJ + 1
                             rowTitle = dtbTitle.NewRow()
@@ -1643,7 +1643,7 @@ Public Class RptMT2125_Out
                             rowTitle("TOFLAG") = .gudt項目Data(i).mintToTxtFlag
                             dtbTitle.Rows.Add(rowTitle)
                         End If
-                    Case 17
+                    Case C_カラー
                         If .gudt項目Data(i).mintFlag = 1 Then
                             intJ = intJ + 1
                             rowTitle = dtbTitle.NewRow()
@@ -1654,7 +1654,7 @@ Public Class RptMT2125_Out
                             rowTitle("TOFLAG") = .gudt項目Data(i).mintToTxtFlag
                             dtbTitle.Rows.Add(rowTitle)
                         End If
-                    Case 18
+                    Case C_サイズ
                         If .gudt項目Data(i).mintFlag = 1 Then
                             intJ = intJ + 1
                             rowTitle = dtbTitle.NewRow()
@@ -1665,7 +1665,7 @@ Public Class RptMT2125_Out
                             rowTitle("TOFLAG") = .gudt項目Data(i).mintToTxtFlag
                             dtbTitle.Rows.Add(rowTitle)
                         End If
-                    Case 19
+                    Case C_季節
                         If .gudt項目Data(i).mintFlag = 1 Then
                             intJ = intJ + 1
                             rowTitle = dtbTitle.NewRow()
@@ -1688,7 +1688,7 @@ Public Class RptMT2125_Out
                             dtbTitle.Rows.Add(rowTitle)
                         End If
 
-                    Case 20
+                    Case C_年月日
                         If .gudt項目Data(i).mintFlag = 1 Then
                             intJ = intJ + 1
                             rowTitle = dtbTitle.NewRow()
@@ -1700,7 +1700,7 @@ Public Class RptMT2125_Out
                             dtbTitle.Rows.Add(rowTitle)
                         End If
 
-                    Case 21
+                    Case C_年月日２
                         If .gudt項目Data(i).mintFlag = 1 Then
                             intJ = intJ + 1
                             rowTitle = dtbTitle.NewRow()
@@ -1711,7 +1711,7 @@ Public Class RptMT2125_Out
                             rowTitle("TOFLAG") = .gudt項目Data(i).mintToTxtFlag
                             dtbTitle.Rows.Add(rowTitle)
                         End If
-                    Case 22
+                    Case C_年月日３
                         If .gudt項目Data(i).mintFlag = 1 Then
                             intJ = intJ + 1
                             rowTitle = dtbTitle.NewRow()
@@ -1722,7 +1722,7 @@ Public Class RptMT2125_Out
                             rowTitle("TOFLAG") = .gudt項目Data(i).mintToTxtFlag
                             dtbTitle.Rows.Add(rowTitle)
                         End If
-                    Case 23
+                    Case C_年月日４
                         If .gudt項目Data(i).mintFlag = 1 Then
                             intJ = intJ + 1
                             rowTitle = dtbTitle.NewRow()

@@ -130,52 +130,52 @@ Public Class mFrmMT2125
         strDATA = Split(mXml画面定義.Xmlタイトル, ",")          '帳票ヘッダー１
         Call sub各項目定義変換処理(strDATA, 0)
         strDATA = Split(mXml画面定義.Xml店舗, ",")          '店舗
-        Call sub各項目定義変換処理(strDATA, 1)
+        Call sub各項目定義変換処理(strDATA, C_店舗)
         strDATA = Split(mXml画面定義.Xml年月, ",")          '基準年月
-        Call sub各項目定義変換処理(strDATA, 2)
+        Call sub各項目定義変換処理(strDATA, C_年月)
         strDATA = Split(mXml画面定義.Xml日付, ",")          '基準日付
-        Call sub各項目定義変換処理(strDATA, 3)
+        Call sub各項目定義変換処理(strDATA, C_日付)
         strDATA = Split(mXml画面定義.Xml大分類, ",")          '大分類
-        Call sub各項目定義変換処理(strDATA, 4)
+        Call sub各項目定義変換処理(strDATA, C_大分)
         strDATA = Split(mXml画面定義.Xml分類, ",")            '分類
-        Call sub各項目定義変換処理(strDATA, 5)
+        Call sub各項目定義変換処理(strDATA, C_分類)
         strDATA = Split(mXml画面定義.Xml部門, ",")            '部門
-        Call sub各項目定義変換処理(strDATA, 6)
+        Call sub各項目定義変換処理(strDATA, C_部門)
         strDATA = Split(mXml画面定義.Xml仕入先, ",")          '仕入先
-        Call sub各項目定義変換処理(strDATA, 7)
+        Call sub各項目定義変換処理(strDATA, C_仕入先)
         strDATA = Split(mXml画面定義.Xmlメーカー, ",")      'メーカー
-        Call sub各項目定義変換処理(strDATA, 8)
+        Call sub各項目定義変換処理(strDATA, C_メーカー)
         strDATA = Split(mXml画面定義.Xml商品, ",")            '商品
-        Call sub各項目定義変換処理(strDATA, 9)
+        Call sub各項目定義変換処理(strDATA, C_商品)
         strDATA = Split(mXml画面定義.Xml得意先, ",")          '得意先
-        Call sub各項目定義変換処理(strDATA, 10)
+        Call sub各項目定義変換処理(strDATA, C_得意先)
         strDATA = Split(mXml画面定義.Xml担当者, ",")          '担当者
-        Call sub各項目定義変換処理(strDATA, 11)
+        Call sub各項目定義変換処理(strDATA, C_担当者)
         strDATA = Split(mXml画面定義.Xmlクラス, ",")        'クラス
-        Call sub各項目定義変換処理(strDATA, 12)
+        Call sub各項目定義変換処理(strDATA, C_クラス)
         strDATA = Split(mXml画面定義.Xml委託, ",")            '委託
-        Call sub各項目定義変換処理(strDATA, 13)
+        Call sub各項目定義変換処理(strDATA, C_委託)
         strDATA = Split(mXml画面定義.Xmlレポート, ",")        'レポート
-        Call sub各項目定義変換処理(strDATA, 14)
+        Call sub各項目定義変換処理(strDATA, C_レポート)
         strDATA = Split(mXml画面定義.Xmlレジ, ",")            'レジ
-        Call sub各項目定義変換処理(strDATA, 15)
+        Call sub各項目定義変換処理(strDATA, C_レジ)
         strDATA = Split(mXml画面定義.Xmlチェック1, ",")        'チェック項目
-        Call subチェックボックス定義変換処理(strDATA, 1)
+        Call subチェックボックス定義変換処理(strDATA, C_チェック1)
         strDATA = Split(mXml画面定義.Xmlチェック2, ",")        'チェック項目
-        Call subチェックボックス定義変換処理(strDATA, 2)
+        Call subチェックボックス定義変換処理(strDATA, C_チェック2)
         strDATA = Split(mXml画面定義.Xmlラジオ1, ",")        'ラジオ項目
-        Call subラジオボックス定義変換処理(strDATA, 1)
+        Call subラジオボックス定義変換処理(strDATA, C_ラジオ1)
         strDATA = Split(mXml画面定義.Xmlラジオ2, ",")        'ラジオ項目
-        Call subラジオボックス定義変換処理(strDATA, 2)
+        Call subラジオボックス定義変換処理(strDATA, C_ラジオ2)
 
         strDATA = Split(mXml画面定義.Xml帳票ヘッダーA, ",")    '帳票ヘッダー１
-        Call sub帳票ヘッダー項目定義変換処理(strDATA, 1)
+        Call sub帳票ヘッダー項目定義変換処理(strDATA, C_ヘッダー1)
         strDATA = Split(mXml画面定義.Xml帳票ヘッダーB, ",")    '帳票ヘッダー２
-        Call sub帳票ヘッダー項目定義変換処理(strDATA, 2)
+        Call sub帳票ヘッダー項目定義変換処理(strDATA, C_ヘッダー2)
         strDATA = Split(mXml画面定義.Xml帳票ヘッダーC, ",")    '帳票ヘッダー３
-        Call sub帳票ヘッダー項目定義変換処理(strDATA, 3)
+        Call sub帳票ヘッダー項目定義変換処理(strDATA, C_ヘッダー3)
         strDATA = Split(mXml画面定義.Xml帳票ヘッダーD, ",")    '帳票ヘッダー４
-        Call sub帳票ヘッダー項目定義変換処理(strDATA, 4)
+        Call sub帳票ヘッダー項目定義変換処理(strDATA, C_ヘッダー4)
         ''
         gstrPrinterNm = mXml画面定義.Xmlプリンター                              'プリンタ中名称
 
@@ -452,7 +452,7 @@ Public Class mFrmMT2125
         Dim strBuffer As String
         Dim intI As Integer
 
-        intI = 1
+        intI = C_ヘッダー1
         strBuffer = ""
                 strBuffer = strBuffer _
                 & gudt帳票ヘッダー項目Data(intI).mstrHeaderNm1.Trim             'mstrHeaderNm1
@@ -823,7 +823,7 @@ Public Class mFrmMT2125
             strTANTO_Nm = gFnc担当者名称取得(lngTANTO).Trim
         End If
         '小計
-        strTEXT = gudt帳票ヘッダー項目Data(1).mstrHeaderNm16
+        strTEXT = gudt帳票ヘッダー項目Data(C_ヘッダー1).mstrHeaderNm16
         strBuffer = strBuffer & strTENPO_To
         strBuffer = strBuffer & "," & strTENPO_Nm
         strBuffer = strBuffer & "," & strTANTO_To
@@ -843,7 +843,7 @@ Public Class mFrmMT2125
             rowData = gFncDtbテーブル集計(gdtb集計_担当_月間)
         End If
 
-        strTEXT = gudt帳票ヘッダー項目Data(1).mstrHeaderNm17
+        strTEXT = gudt帳票ヘッダー項目Data(C_ヘッダー1).mstrHeaderNm17
         strBuffer = strBuffer & strTENPO_To
         strBuffer = strBuffer & "," & strTENPO_Nm
         strBuffer = strBuffer & "," & strTANTO_To
@@ -875,7 +875,7 @@ Public Class mFrmMT2125
         Else
             rowData = gFncDtbテーブル集計(gdtb集計_担当_月間)
         End If
-        strTEXT = gudt帳票ヘッダー項目Data(1).mstrHeaderNm18
+        strTEXT = gudt帳票ヘッダー項目Data(C_ヘッダー1).mstrHeaderNm18
         strBuffer = strBuffer & strTENPO_To
         strBuffer = strBuffer & "," & strTENPO_Nm
         strBuffer = strBuffer & "," & strTANTO_To
@@ -907,7 +907,7 @@ Public Class mFrmMT2125
         ' customers, sits in the date column position and the line ends there. It divides gross
         ' URIAGE, not net sales, by customers and rounds to a whole number, so 50000 over 40
         ' customers gives 1250.
-        strBuffer = strBuffer & "," & gudt帳票ヘッダー項目Data(1).mstrHeaderNm19
+        strBuffer = strBuffer & "," & gudt帳票ヘッダー項目Data(C_ヘッダー1).mstrHeaderNm19
         '現年の計算 
         If udtCSV_データ.dec客数 = 0 Then
             strBuffer = strBuffer & ","     '日付
@@ -946,7 +946,7 @@ Public Class mFrmMT2125
         strBuffer = strBuffer & "," & strTENPO_Nm
         strBuffer = strBuffer & "," & strTANTO_To
         strBuffer = strBuffer & "," & strTANTO_Nm
-        strBuffer = strBuffer & "," & gudt帳票ヘッダー項目Data(1).mstrHeaderNm20
+        strBuffer = strBuffer & "," & gudt帳票ヘッダー項目Data(C_ヘッダー1).mstrHeaderNm20
         udtCSV_データ.dec数量 = rowData("KOSU")
         udtCSV_データ.dec客数 = rowData("KYAKU")
         udtCSV_データ.dec会員 = rowData("KAIIN")
@@ -996,7 +996,7 @@ Public Class mFrmMT2125
         strBuffer = strBuffer & "," & strTENPO_Nm
         strBuffer = strBuffer & "," & strTANTO_To
         strBuffer = strBuffer & "," & strTANTO_Nm
-        strBuffer = strBuffer & "," & gudt帳票ヘッダー項目Data(1).mstrHeaderNm21
+        strBuffer = strBuffer & "," & gudt帳票ヘッダー項目Data(C_ヘッダー1).mstrHeaderNm21
         strBuffer = strBuffer & ","     '日付
         udtCSV_データ.dec数量 = rowData("KOSU")
         udtCSV_データ.dec客数 = rowData("KYAKU")
@@ -1759,7 +1759,7 @@ Public Class mFrmMT2125
 
     Private Sub sub集計明細_店舗検索条件()
         With gFrm集計明細
-            If gudt項目Data(1).mintFlag = 1 Then
+            If gudt項目Data(C_店舗).mintFlag = 1 Then
                 If gintIni処理店舗 = 99999 Then
                     If CLng(gFrmプリント範囲.txt店舗From.Text) = 0 And CLng(gFrmプリント範囲.txt店舗To.Text) >= 99999 Then
                         .gPara基本(03).blnWhereFlag = False
@@ -1783,7 +1783,7 @@ Public Class mFrmMT2125
     ''' </summary>
     Private Sub sub集計明細_担当者検索条件()
         With gFrm集計明細
-            If gudt項目Data(11).mintFlag = 1 Then
+            If gudt項目Data(C_担当者).mintFlag = 1 Then
                 If CLng(gFrmプリント範囲.txt担当者From.Text) = 0 And CLng(gFrmプリント範囲.txt担当者To.Text) >= 9999999999999 Then
                 Else
                     .gPara基本(11).blnWhereFlag = True
@@ -2254,7 +2254,7 @@ Public Class mFrmMT2125
         ' With a fixed processing store, ToTxtFlag of the store item is cleared and the year-month
         ' text is selected.
         If gintIni処理店舗 <> 99999 Then
-            gFrmプリント範囲.gudt項目Data(1).mintToTxtFlag = 0
+            gFrmプリント範囲.gudt項目Data(C_店舗).mintToTxtFlag = 0
             gFrmプリント範囲.txt年月From.SelectAll()
         End If
     End Sub
@@ -2376,13 +2376,13 @@ Public Class mFrmMT2125
             ' With processing store 99999, both individual and total blocks are preset; with a
             ' fixed store, only individual blocks.
             If gintIni処理店舗 = 99999 Then
-                .gudtチェックボックス項目Data(1).mblnchkNm1_Chk = True                          '店舗が99999なら、プリント店舗は個別店舗と店舗合計
-                .gudtチェックボックス項目Data(1).mblnchkNm2_Chk = True
+                .gudtチェックボックス項目Data(C_チェック1).mblnchkNm1_Chk = True                          '店舗が99999なら、プリント店舗は個別店舗と店舗合計
+                .gudtチェックボックス項目Data(C_チェック1).mblnchkNm2_Chk = True
             Else
-                .gudtチェックボックス項目Data(1).mblnchkNm1_Chk = True                          '店舗指定なら、プリント店舗は個別店舗
-                .gudtチェックボックス項目Data(1).mblnchkNm2_Chk = False
+                .gudtチェックボックス項目Data(C_チェック1).mblnchkNm1_Chk = True                          '店舗指定なら、プリント店舗は個別店舗
+                .gudtチェックボックス項目Data(C_チェック1).mblnchkNm2_Chk = False
             End If
-            .gudtラジオボックス項目Data(1).mblnchkNm1_Chk = True
+            .gudtラジオボックス項目Data(C_ラジオ1).mblnchkNm1_Chk = True
             ' Runs before ShowDialog so the command-line choice is in place when the range form
             ' opens.
             Call subCommand_処理()
@@ -2399,7 +2399,7 @@ Public Class mFrmMT2125
     Private Sub subCommand_処理()
         'Commnad(2) 伝票印字 1:表示 2:即印字 3:ＰＤＦ 4:ＣＳＶ
         With gFrmプリント範囲
-            Dim intI As Integer = 2
+            Dim intI As Integer = C_ラジオ2
             If .gudtラジオボックス項目Data(intI).mintFlag = 1 Then
                 If gudtCommandData(1).mstrConnand = Nothing Then
                     .gudtラジオボックス項目Data(intI).mblnchkNm6_Chk = True
