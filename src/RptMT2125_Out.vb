@@ -20,14 +20,14 @@ Public Class RptMT2125_Out
     ''' <summary>
     ''' Counter for the alternate shading of detail rows.
     ''' </summary>
-    Private i As Integer = 1
+    Private mintShadeCnt As Integer = 1
     Private mintGyo As Integer
     Private mintDataMax As Integer
     ''' <summary>
     ''' The row count is read when the report object is created. gdtb作表メイン must therefore be filled
     ''' before construction, and rows added later are never fetched.
     ''' </summary>
-    Private mintDitailMax As Integer = gdtb作表メイン.Rows.Count
+    Private mintDetailMax As Integer = gdtb作表メイン.Rows.Count
     Private mintMaxPage As Integer
     Private mintPage As Integer
     Private mbln1LinePrint As Boolean
@@ -463,7 +463,7 @@ Public Class RptMT2125_Out
         End With
 
         ' Starts the shading count at 0 so the first detail record is shaded.
-        i = 0
+        mintShadeCnt = 0
 
         mintPage = 0
         mintGyo = 0
@@ -482,7 +482,7 @@ Public Class RptMT2125_Out
 
         ' The progress bar maximum is the full row count, skipped rows included, because FetchData
         ' advances the bar for those rows too.
-        gcntFP.mcntFPintPbar(0) = mintDitailMax
+        gcntFP.mcntFPintPbar(0) = mintDetailMax
     End Sub
 
     ''' <summary>
@@ -490,7 +490,7 @@ Public Class RptMT2125_Out
     ''' mintI moves to the next row only after the last day has been emitted, so a range of the 1st
     ''' to the 31st turns one store/staff row into 31 detail records, one per call of this event.
     ''' </summary>
-    Private Sub RptMT2125_Out2_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles Me.FetchData
+    Private Sub RptMT2125_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles Me.FetchData
 
         Dim intTENPO As Integer
         Dim lngTANTO As Long
@@ -498,9 +498,9 @@ Public Class RptMT2125_Out
         Dim rowFind集計_月間 As DataRow
         Dim objKEY(1) As Object
 
-        ' An empty table gives mintDitailMax 0 and ends the data on the first call, so no detail
+        ' An empty table gives mintDetailMax 0 and ends the data on the first call, so no detail
         ' records are printed.
-        If mintI > mintDitailMax - 1 Then
+        If mintI > mintDetailMax - 1 Then
             eArgs.EOF = True
             Exit Sub
         End If
@@ -510,7 +510,7 @@ Public Class RptMT2125_Out
         ' because skipping can reach the end of the table.
         Do
 
-            If mintI > mintDitailMax - 1 Then
+            If mintI > mintDetailMax - 1 Then
                 eArgs.EOF = True
                 Exit Sub
             End If
@@ -732,14 +732,14 @@ Public Class RptMT2125_Out
         ' colBack is never assigned, so odd rows get the default Color value rather than a chosen
         ' color.
         Dim colBack As System.Drawing.Color
-        ' Even counts are shaded. i is set to 0 in DataInitialize and after each group footer, so
-        ' every group starts with a shaded row.
-        If i Mod 2 = 0 Then
+        ' Even counts are shaded. mintShadeCnt is set to 0 in DataInitialize and after each group
+        ' footer, so every group starts with a shaded row.
+        If mintShadeCnt Mod 2 = 0 Then
             Detail.BackColor = Color.Gainsboro
         Else
             Detail.BackColor = colBack
         End If
-        i = i + 1
+        mintShadeCnt = mintShadeCnt + 1
 
     End Sub
 
@@ -1216,7 +1216,7 @@ Public Class RptMT2125_Out
         End If
 
         ' Restarts the shading count so the next group's first detail record is shaded.
-        i = 0
+        mintShadeCnt = 0
 
     End Sub
 
@@ -1232,27 +1232,27 @@ Public Class RptMT2125_Out
     Private Sub sub検索条件設定処理()
         Dim dtbTitle As System.Data.DataTable = New System.Data.DataTable()
         Dim i As Integer
-        Dim dtv主キー As System.Data.DataView
+        Dim dtvTitle As System.Data.DataView
         Dim strSetSort As String = " POSY "
-        Dim dtb集計_月間_Sort As System.Data.DataTable
+        Dim dtbTitle_Sort As System.Data.DataTable
 
-        Call subdtbTilet_New_Set(dtbTitle)
+        Call subdtbTitle_New_Set(dtbTitle)
         ' i starts at -1, so after Sub検索条件格納 it holds the index of the last condition row, or
         ' stays -1 when none was added. Sub検索条件設定 then loops from 0 to i, which runs no passes in
         ' the empty case.
         i = -1
         Call Sub検索条件格納(dtbTitle, i)
-        dtv主キー = dtbTitle.DefaultView
-        dtb集計_月間_Sort = dtbTitle.Clone
+        dtvTitle = dtbTitle.DefaultView
+        dtbTitle_Sort = dtbTitle.Clone
         ' Sorting through the DefaultView and importing the rows into a clone gives a table whose
         ' row order is POSY order. Sub検索条件設定 needs this because it reads the rows by index.
-        dtv主キー.Sort = strSetSort
-        Dim rowv主キー As DataRowView
-        For Each rowv主キー In dtv主キー
-            dtb集計_月間_Sort.ImportRow(rowv主キー.Row)
+        dtvTitle.Sort = strSetSort
+        Dim rowvTitle As DataRowView
+        For Each rowvTitle In dtvTitle
+            dtbTitle_Sort.ImportRow(rowvTitle.Row)
         Next
         dtbTitle.Clear()
-        dtbTitle = dtb集計_月間_Sort
+        dtbTitle = dtbTitle_Sort
         Call Sub検索条件設定(dtbTitle, i)
 
         dtbTitle = Nothing
@@ -1382,7 +1382,7 @@ Public Class RptMT2125_Out
     ''' Defines the condition table. The defaults let a row that never sets TO or TOFLAG read as ""
     ''' and 0, which Sub検索条件設定 relies on when it applies CInt to TOFLAG.
     ''' </summary>
-    Private Sub subdtbTilet_New_Set(ByRef dtbtitle As System.Data.DataTable)
+    Private Sub subdtbTitle_New_Set(ByRef dtbtitle As System.Data.DataTable)
         dtbtitle.Clear()                                                 'データテーブルを初期化
         dtbtitle.Columns.Add("NAME", GetType(System.String))            'データテーブルにカラム項目追加
         dtbtitle.Columns.Add("POSY", GetType(System.Int32))

@@ -527,8 +527,8 @@ Public Class mFrmMT2125
     Private Function fncCSV_Write_Item() As Boolean
         Dim intRec As Integer = 0
         Dim dtmDate As Date
-        Dim lngDateWork_To As Date
-        Dim rowEIGYO As DataRow
+        Dim dtmDateWork_To As Date
+        Dim row作表メイン As DataRow
         Dim strTENPO_To As String
         Dim strTENPO_Nm As String
         Dim strTanto_To As String
@@ -538,21 +538,21 @@ Public Class mFrmMT2125
 
         gFrmプリント範囲.CntFP.mcntFPintPbar(0) = gdtb作表メイン.Rows.Count
         gFrmプリント範囲.CntFP.mcntFPintPbar(1) = intRec
-        For Each rowEIGYO In gdtb作表メイン.Rows
+        For Each row作表メイン In gdtb作表メイン.Rows
             intRec = intRec + 1
             '停止
             gFrmプリント範囲.CntFP.mcntFPintPbar(1) = intRec
             gFrmプリント範囲.CntFP.cntsubFP_Disp(6)
 
-            Dim intTENPO As Integer = rowEIGYO("TENPO")
-            Dim lngTANTO As Long = rowEIGYO("TANTO")
+            Dim intTENPO As Integer = row作表メイン("TENPO")
+            Dim lngTANTO As Long = row作表メイン("TANTO")
             ' With chk1_1 unchecked, only the 99999 store-total key, always registered with staff
             ' 0, reaches the else branch. All other rows are skipped.
             If gblnItemTenpo = False And (intTENPO <> C_全店合計キー Or lngTANTO <> 0) Then
             Else
                 ' The zero-sales option drops only individual store rows; it never removes the
                 ' store-total row.
-                If gblnZeroOff = True And (intTENPO <> C_全店合計キー Or lngTANTO <> 0) And CBool(rowEIGYO("TUKI_ARI")) = False Then
+                If gblnZeroOff = True And (intTENPO <> C_全店合計キー Or lngTANTO <> 0) And CBool(row作表メイン("TUKI_ARI")) = False Then
                     Continue For
                 End If
                 If gblnAllTenpo = False And intTENPO = C_全店合計キー And lngTANTO = 0 Then
@@ -577,7 +577,7 @@ Public Class mFrmMT2125
                 ' Do ... Loop While writes the first day before testing, so one day line is
                 ' written even when the range is empty.
                 dtmDate = gdtmDate_From
-                lngDateWork_To = gdtmDate_To
+                dtmDateWork_To = gdtmDate_To
                 Dim strBuffer As String
                 ' A Dim with New inside the loop runs again on every pass, so the subtotal
                 ' restarts at zero for each store and staff block.
@@ -640,7 +640,7 @@ Public Class mFrmMT2125
                         Exit Function
                     End If
                     dtmDate = dtmDate.AddDays(1)
-                Loop While dtmDate <= lngDateWork_To
+                Loop While dtmDate <= dtmDateWork_To
 
                 'ファイル書き込み
                 strBuffer = fncCSV_フッター行編集(intTENPO, lngTANTO, udtCSV_データ)
@@ -1089,8 +1089,8 @@ Public Class mFrmMT2125
     ''' Every measure column defaults to 0. The output code relies on this when it reads a detached
     ''' NewRow for a missing key.
     ''' </summary>
-    Private Sub sub集計テーブル初期化_Sub(ByVal gdtbTable As DataTable)
-        With gdtbTable
+    Private Sub sub集計テーブル初期化_Sub(ByVal dtbTable As DataTable)
+        With dtbTable
             .Columns.Add("KOSU", GetType(Decimal))
             .Columns("KOSU").DefaultValue = 0
             .Columns.Add("KYAKU", GetType(Decimal))
@@ -1623,7 +1623,7 @@ Public Class mFrmMT2125
                             End With
                             gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
 
-                            intAns = subPDFFile_Out()
+                            intAns = fncPDFFile_Out()
                             If intAns = 0 Then
                                 gintPrintType = 3
                                 FrmRptPrint.ShowDialog()
@@ -1798,7 +1798,7 @@ Public Class mFrmMT2125
     ''' Asks for the PDF file and returns the dialog status, where 0 means a file was chosen. Unlike
     ''' the CSV path, the chosen folder is not remembered.
     ''' </summary>
-    Private Function subPDFFile_Out() As Integer
+    Private Function fncPDFFile_Out() As Integer
         Dim strCSV_File As String
         Dim intR As Integer
 
@@ -1844,7 +1844,7 @@ Public Class mFrmMT2125
             End With
             gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
         End If
-        subPDFFile_Out = intR
+        fncPDFFile_Out = intR
     End Function
 
     ''' <summary>
