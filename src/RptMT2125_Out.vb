@@ -729,15 +729,12 @@ Public Class RptMT2125_Out
         Detail.AddBookmark("(店舗：" & txtTENPO_CD.Text & ")" & txtTENPO_NM.Text _
                             & "\" & "(担当者：" & txtTANTO_CD.Text & ")" & txtTANTO_NM.Text)
 
-        ' colBack is never assigned, so odd rows get the default Color value rather than a chosen
-        ' color.
-        Dim colBack As System.Drawing.Color
         ' Even counts are shaded. mintShadeCnt is set to 0 in DataInitialize and after each group
         ' footer, so every group starts with a shaded row.
         If mintShadeCnt Mod 2 = 0 Then
             Detail.BackColor = Color.Gainsboro
         Else
-            Detail.BackColor = colBack
+            Detail.BackColor = Color.Empty
         End If
         mintShadeCnt = mintShadeCnt + 1
 

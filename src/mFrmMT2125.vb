@@ -354,7 +354,6 @@ Public Class mFrmMT2125
     ''' the title, so 日 別 担 当 者 別 売 上 表 gives 日別担当者別売上表, then _, the program id and .csv.
     ''' </summary>
     Private Sub subＣＳＶ書出処理()
-        Dim strCSV_File As String
         Dim intR As Integer
 
         'ファイル選択
@@ -374,7 +373,6 @@ Public Class mFrmMT2125
         gobjCommDB.mstrCSV_Write_Filter = "CSVファイル(*.csv)|*.CSV"
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".CSV"
         gobjCommDB.pfcCSV_Write_Main()
-        strCSV_File = gobjCommDB.mstrCSV_Write_File_Name
         intR = gobjCommDB.mintCSV_Write_Status
         If intR = 0 Then
             'ファイル書き込み
@@ -1123,7 +1121,6 @@ Public Class mFrmMT2125
         Dim dtmSTART As Date
         Dim dtmEND As Date
         Dim dtbTENPO As DataTable
-        Dim rowData As DataRow
         Dim Pkey(1) As Object
         Dim rowDataWork As DataRow
         Dim strSQL As String = ""
@@ -1799,7 +1796,6 @@ Public Class mFrmMT2125
     ''' the CSV path, the chosen folder is not remembered.
     ''' </summary>
     Private Function fncPDFFile_Out() As Integer
-        Dim strCSV_File As String
         Dim intR As Integer
 
         gobjCommDB.mstrCSV_Write_Title = Replace(Replace(gHeaderTitle, "　", ""), " ", "") & "ＰＤＦ書出し"
@@ -1808,7 +1804,6 @@ Public Class mFrmMT2125
         gobjCommDB.mstrCSV_Write_Filter = "PDFファイル(*.pdf)|*.PDF"
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".PDF"
         gobjCommDB.pfcCSV_Write_Main()
-        strCSV_File = gobjCommDB.mstrCSV_Write_File_Name
         intR = gobjCommDB.mintCSV_Write_Status
         If intR = 0 Then
             'ﾌｧｲﾙ書込み中
