@@ -1,7 +1,7 @@
 Imports System.IO
 Imports Xunit
 
-''' <summary>Job 2, F8 ＣＳＶ, and the rules of the month's figures it rests on.</summary>
+''' <summary>F8 ＣＳＶ and the rules of the month's figures it rests on.</summary>
 Public Class CsvTests
 
     Private ReadOnly mstrCsv As String = Path.Combine(gstrDir, "test.csv")

@@ -7,7 +7,7 @@ Imports Frmプリント範囲
 ''' <summary>
 ''' Runs the program as it joins itself: the real mFrmMT2125 on its own UI thread, over a database
 ''' built from the stand-ins' schema with the test's rows. Each step acts on the range screen from a
-''' timer; while a step's job has a modal window open (a message box, the report form, a dialog),
+''' timer; while a step has a modal window open (a message box, the report form, a dialog),
 ''' the timer hands that window to the test's handler instead.
 ''' </summary>
 Public Module Harness

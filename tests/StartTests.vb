@@ -1,7 +1,7 @@
 Imports System.IO
 Imports Xunit
 
-''' <summary>Job 1 (the start, F1 and Shift+F1) and job 6 (Shift+F5 設定).</summary>
+''' <summary>The start, F1 終了, Shift+F1 担当者 and Shift+F5 設定.</summary>
 Public Class StartTests
 
     <Fact>
