@@ -20,6 +20,8 @@ Public Class mFrmRptPrint
     ''' <summary>
     ''' 帳票は画面が出てから作る。RptMT2125_Out は作成時に gdtb作表メイン の件数を読むので、
     ''' 集計が終わった後（ShowDialog の後）でなければならない。
+    ''' 閉じるときは DialogResult を入れる。Mono の Close() は、別のモーダル画面（範囲画面）が
+    ''' まだアクティブな間（ウィンドウマネージャがあるとき）は無視されるため。
     ''' </summary>
     Private Sub mFrmRptPrint_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         Me.Refresh()
@@ -33,17 +35,17 @@ Public Class mFrmRptPrint
                 Case 2                          '印刷
                     mRpt.Document.Printer.PrinterName = fncプリンタ名取得()
                     mRpt.Document.Print(False, False)
-                    Me.Close()
+                    Me.DialogResult = DialogResult.OK
                 Case 3                          'PDF
                     Dim objPdf As New DataDynamics.ActiveReports.Export.Pdf.PdfExport
                     objPdf.Export(mRpt.Document, gobjCommDB.mstrCSV_Write_File_Name)
-                    Me.Close()
+                    Me.DialogResult = DialogResult.OK
                 Case Else
-                    Me.Close()
+                    Me.DialogResult = DialogResult.Cancel
             End Select
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, Me.Text)
-            Me.Close()
+            Me.DialogResult = DialogResult.Abort
         End Try
     End Sub
 
@@ -60,6 +62,14 @@ Public Class mFrmRptPrint
     Private Sub mFrmRptPrint_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         'gcntFP は共用なので、この画面と一緒に破棄されないよう外しておく
         Me.Controls.Remove(gcntFP)
+    End Sub
+
+    ''' <summary>
+    ''' 閉じた後、キー入力の行き先を範囲画面へ戻す。Mono は入力の行き先を持つ画面を破棄すると
+    ''' 行き先をなくし、範囲画面が活性化し直されるまで戻さない（2・3 では活性化し直されない）。
+    ''' </summary>
+    Private Sub mFrmRptPrint_HandleDestroyed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.HandleDestroyed
+        gFrmプリント範囲.Focus()
     End Sub
 
 End Class

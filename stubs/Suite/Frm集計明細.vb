@@ -61,6 +61,7 @@ Namespace Frm集計明細
             StartPosition = FormStartPosition.CenterScreen
             ControlBox = False
             ShowInTaskbar = False
+            Enabled = False                     'never takes the keyboard from the range screen
             Controls.Add(mlblMsg)
             subPara_new()
         End Sub
@@ -77,7 +78,10 @@ Namespace Frm集計明細
             Next
         End Sub
 
-        ''' <summary>Shows the progress window while the extraction runs, then closes it.</summary>
+        ''' <summary>
+        ''' Shows the progress window while the extraction runs, then closes it. Its window is destroyed,
+        ''' not only hidden: a window manager that has not yet mapped it would otherwise map it after.
+        ''' </summary>
         Public Shadows Function ShowDialog() As DialogResult
             Show()
             Refresh()
@@ -86,6 +90,7 @@ Namespace Frm集計明細
                 If gintDataTableNo = 2 Then gudtOutTable_2 = dtb Else gudtOutTable_1 = dtb
             Finally
                 Hide()
+                DestroyHandle()
             End Try
             Return DialogResult.OK
         End Function
